@@ -35,13 +35,13 @@ Partial Public Class BBO_Pool
         Dim strDato As String
 
         Dim path As String = GetExecutingAssembly.CodeBase
-        path = Right(path, Len(path) - 8)
+        path = Right(path, Len(path) - 7)
         While Not Right(path, 1) = "/"
             path = Left(path, Len(path) - 1)
         End While
         path = Left(path, Len(path) - 4) & "BBO"
 
-        Using sr As New System.IO.StreamReader("d:\proyectos\bridge\BBO\Archivo.lin")
+        Using sr As New System.IO.StreamReader(path & "/Archivo.lin")
             Do
                 Linea = Linea + 1
 
