@@ -45,7 +45,6 @@ Partial Public Class BBO_Pool
             Do
                 Linea = Linea + 1
 
-                Dim tRow As New TableRow
                 strDato = sr.ReadLine
 
                 If Linea > 1 Then 'El primero se elimina
