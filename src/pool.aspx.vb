@@ -76,7 +76,7 @@ Partial Public Class BBO_Pool
     End Sub
 
     Private Sub Dato(ByVal Linea As String)
-        Dim Columna As Long
+        Dim Puntos As Long
         Dim Ini As String
         Dim Fin As String
 
@@ -92,47 +92,47 @@ Partial Public Class BBO_Pool
             Ini = Mid(Linea, pos_E + 2, pos_J - pos_E - 3)
             Fin = Mid(Linea, pos_J + 2, Len(Linea) - pos_J)
 
-            Dim Column As Data.DataSet = obj_BBO.Puntos_Columna
+            Dim Columna As Data.DataSet = obj_BBO.Puntos_Columna
 
             ' Maps finishing position to points: 1→10, 2→7, 3→5, 4→4, 5→3, 6–10→2. Any other
-            ' position leaves Columna at 0.
+            ' position leaves Puntos at 0.
             Select Case Voto
                 Case 1
-                    Columna = 10
+                    Puntos = 10
                 Case 2
-                    Columna = 7
+                    Puntos = 7
                 Case 3
-                    Columna = 5
+                    Puntos = 5
                 Case 4
-                    Columna = 4
+                    Puntos = 4
                 Case 5
-                    Columna = 3
+                    Puntos = 3
                 Case 6
-                    Columna = 2
+                    Puntos = 2
                 Case 7
-                    Columna = 2
+                    Puntos = 2
                 Case 8
-                    Columna = 2
+                    Puntos = 2
                 Case 9
-                    Columna = 2
+                    Puntos = 2
                 Case 10
-                    Columna = 2
+                    Puntos = 2
             End Select
 
             ' Both players of the entry, Ini and Fin, get the same points. A player with no row is
             ' inserted, otherwise updated.
             Dim Dato As Data.DataSet = obj_BBO.Puntos_Pk(Ini)
             If Dato.Tables(0).Rows.Count = 0 Then
-                obj_BBO.Puntos_Ins(Ini, Column.Tables(0).Rows(0).Item(0), Columna)
+                obj_BBO.Puntos_Ins(Ini, Columna.Tables(0).Rows(0).Item(0), Puntos)
             Else
-                obj_BBO.Puntos_Upd(Ini, Column.Tables(0).Rows(0).Item(0), Columna)
+                obj_BBO.Puntos_Upd(Ini, Columna.Tables(0).Rows(0).Item(0), Puntos)
             End If
 
             Dato = obj_BBO.Puntos_Pk(Fin)
             If Dato.Tables(0).Rows.Count = 0 Then
-                obj_BBO.Puntos_Ins(Fin, Column.Tables(0).Rows(0).Item(0), Columna)
+                obj_BBO.Puntos_Ins(Fin, Columna.Tables(0).Rows(0).Item(0), Puntos)
             Else
-                obj_BBO.Puntos_Upd(Fin, Column.Tables(0).Rows(0).Item(0), Columna)
+                obj_BBO.Puntos_Upd(Fin, Columna.Tables(0).Rows(0).Item(0), Puntos)
             End If
         End If
     End Sub
